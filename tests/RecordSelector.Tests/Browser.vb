@@ -2,15 +2,24 @@
 ''' One browser session (one cookie container) against the site that tests/run serves
 ''' </summary>
 Public Class Browser
-    Public Shared ReadOnly SiteUrl As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8090/app")
-    Private ReadOnly _client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer}) With {.Timeout = TimeSpan.FromMinutes(5)}
+    Public Shared ReadOnly SiteUrl As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8090")
+    Private ReadOnly _client As HttpClient
     Private _path As String
+
+    ''' <param name="session">A window of the same browser session, whose cookies this one shares</param>
+    Public Sub New(Optional ByVal session As Browser = Nothing)
+        If session Is Nothing Then
+            _client = New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer}) With {.Timeout = TimeSpan.FromMinutes(5)}
+        Else
+            _client = session._client
+        End If
+    End Sub
 
     ''' <summary>The last page's status and HTML</summary>
     Public Property Status As HttpStatusCode
     Public Property Html As String
 
-    ''' <summary>Requests a path under the application, as the address bar does</summary>
+    ''' <summary>Requests a path on the site, as the address bar does</summary>
     Public Function Open(ByVal path As String) As String
         _path = path
         Return Receive(_client.GetAsync(SiteUrl & path).Result)

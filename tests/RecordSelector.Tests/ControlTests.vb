@@ -6,10 +6,10 @@ Public Class ControlTests
     <Fact>
     Public Sub SelectButtonOpensTheWindowWithTheUrlBuiltFromThePage()
         Dim page As New Browser
-        page.Open("/tests/Caller.aspx")
+        page.Open("/app/tests/Caller.aspx")
         Assert.Equal("javascript:OpenModalDialog('/app/UserControls/RecordSelector.aspx?query=SELECT CustomerID, Name, City FROM Customers" &
                      "&VisibleColumns=Name,City&Datafields=CustomerID|Name&RowReturned=rowReturneduxCustomer&SessionDatafields=DataFieldsReturneduxCustomer" &
-                     "&MultiSelection=False&DialogHeight=470&DialogWidth=600&ShowSearchBox=False&HideColumnsGrid=1&fillRecordsInitially=False&autoPostBack=True'," &
+                     "&MultiSelection=False&DialogHeight=470&DialogWidth=600&ShowSearchBox=True&HideColumnsGrid=N&fillRecordsInitially=True&autoPostBack=True'," &
                      "'uxSelect','470','600');", page.Attribute("uxCustomer_uxSelect", "onclick"))
         Assert.Equal("Pick a customer", page.Attribute("uxCustomer_uxSelect", "title"))
         Assert.Equal("javascript:openlink('/app/tests/New.aspx');", page.Attribute("uxCustomer_uxNew", "onclick"))
@@ -21,7 +21,7 @@ Public Class ControlTests
     <Fact>
     Public Sub SettingSelectedValueLooksTheRowUpAndHandsOnEveryColumn()
         Dim page As New Browser
-        page.Open("/tests/Caller.aspx?value=3")
+        page.Open("/app/tests/Caller.aspx?value=3")
         Assert.Equal("Chiara Russo", page.Attribute("uxCustomer_uxValue", "value"))
         Assert.Equal("ValuesReturned city=Milan;customerid=3;name=Chiara Russo.", page.Text("log"))
         Assert.Equal("3|Chiara Russo|Chiara Russo|True", page.Text("state"))
@@ -30,7 +30,7 @@ Public Class ControlTests
     <Fact>
     Public Sub SelectedValueThatNoRowHoldsLeavesTheControlEmpty()
         Dim page As New Browser
-        page.Open("/tests/Caller.aspx?value=99")
+        page.Open("/app/tests/Caller.aspx?value=99")
         Assert.Equal("ValuesReturned .", page.Text("log"))
         Assert.Equal("|||False", page.Text("state"))
     End Sub
@@ -38,7 +38,7 @@ Public Class ControlTests
     <Fact>
     Public Sub QueryTheDatabaseRefusesThrowsNamingTheControl()
         Dim page As New Browser
-        page.Open("/tests/BadQuery.aspx")
+        page.Open("/app/tests/BadQuery.aspx")
         Assert.Equal(HttpStatusCode.InternalServerError, page.Status)
         Assert.Contains("Query provided in &#39;SelectQuery&#39; property of &#39;uxBroken&#39; is not valid.", page.Html)
     End Sub

@@ -21,10 +21,11 @@
 <body>
     <form id="form1" runat="server">
         <uc:RecordSelector ID="uxCustomer" runat="server" SelectQuery="SELECT CustomerID, Name, City FROM Customers"
-            DataValueField="CustomerID" DataTextField="Name" VisibleColumns="Name,City" HideGridColumns="1"
-            ShowSearchFields="False" FillRecordsInitially="False" ShowNewButton="True" NewButtonUrl="tests/New.aspx"
+            DataValueField="CustomerID" DataTextField="Name" VisibleColumns="Name,City" ShowNewButton="True" NewButtonUrl="tests/New.aspx"
             LinkToUrl="tests/Link.aspx" LinkCaption="Details" ShowActionButton="True" Tooltip="Pick a customer"
             OnValuesReturned="Customer_ValuesReturned" />
+        <uc:RecordSelector ID="uxQuick" runat="server" SelectQuery="SELECT CustomerID, Name, City FROM Customers"
+            DataValueField="CustomerID" DataTextField="Name" AutoPostBack="False" />
         <span id="log"><asp:Literal ID="uxLog" runat="server" /></span>
         <span id="state"><%= uxCustomer.SelectedValue %>|<%= uxCustomer.SelectedItem %>|<%= uxCustomer.Text %>|<%= uxCustomer.HasValue %></span>
     </form>
