@@ -622,6 +622,7 @@ Partial Class PELRAVIAControls_RecordSelector
             _selectedValue = value
             uxDataField.Text = value
             uxValue.Attributes.Clear()
+            ConnectionString = _connectionString
             uxValue.Attributes.Add("State", uxValue.Enabled.ToString)
             uxValue.Attributes.Add("selectedValue", value)
             uxValue.Attributes.Remove("Type")
@@ -1045,6 +1046,7 @@ Partial Class PELRAVIAControls_RecordSelector
                 .Attributes.Add("State", "True")
                 .ReadOnly = _readOnly
             End With
+            ConnectionString = _connectionString
             With uxClear
                 .Enabled = True
                 .Width = Unit.Pixel(0)

@@ -43,4 +43,57 @@ Public Class ControlTests
         Assert.Contains("Query provided in &#39;SelectQuery&#39; property of &#39;uxBroken&#39; is not valid.", page.Html)
     End Sub
 
+    <Fact>
+    Public Sub ClearButtonEmptiesTheControlOnTheServerOrOnTheClient()
+        Dim page As New Browser
+        page.Open("/app/tests/Caller.aspx?value=3")
+        Assert.Null(page.Attribute("uxCustomer_uxClear", "onclick"))
+        Assert.Equal("document.getElementById('uxQuick_uxValue').value='';document.getElementById('uxQuick_uxDataField').value='';" &
+                     "document.getElementById('uxQuick_uxtextField').value='';document.getElementById('uxQuick_uxClear').style.width='0px';return false;",
+                     page.Attribute("uxQuick_uxClear", "onclick"))
+        page.Click("uxCustomer$uxClear")
+        Assert.Equal("ValueCleared.", page.Text("log"))
+        Assert.Equal("|||False", page.Text("state"))
+        Assert.Null(page.Attribute("uxCustomer_uxValue", "value"))
+    End Sub
+
+    <Fact>
+    Public Sub ActionButtonRaisesActionClick()
+        Dim page As New Browser
+        page.Open("/app/tests/Caller.aspx")
+        page.Click("uxCustomer$uxClick")
+        Assert.Equal("ActionClick.", page.Text("log"))
+    End Sub
+
+    <Fact>
+    Public Sub RequiredFieldKeepsThePageInvalidWhileTheControlIsEmpty()
+        Dim page As New Browser
+        page.Open("/app/tests/Caller.aspx")
+        page.Submit("uxCheck", "Check")
+        Assert.Equal("Valid False.", page.Text("log"))
+        Assert.Contains("<li>A customer is required</li>", page.Html)
+        page.Open("/app/tests/Caller.aspx?value=3")
+        page.Submit("uxCheck", "Check")
+        Assert.Equal("Valid True.", page.Text("log"))
+    End Sub
+
+    <Fact>
+    Public Sub VetoShowsTheMessageInsteadOfOpeningTheWindow()
+        Dim page As New Browser
+        page.Open("/app/tests/States.aspx")
+        Assert.Equal("javascript:showmessage('Pick a branch first');", page.Attribute("uxVetoed_uxSelect", "onclick"))
+    End Sub
+
+    <Fact>
+    Public Sub DisabledControlHasNoSelectActionUntilEnabled()
+        Dim page As New Browser
+        page.Open("/app/tests/States.aspx")
+        Assert.Null(page.Attribute("uxDisabled_uxSelect", "onclick"))
+        Assert.EndsWith("/images/Grid_SelectDisabled.gif", page.Attribute("uxDisabled_uxSelect", "src"))
+        Assert.EndsWith("/images/Grid_RefreshDisabled.gif", page.Attribute("uxDisabled_uxClear", "src"))
+        page.Submit("uxEnable", "Enable")
+        Assert.StartsWith("javascript:OpenModalDialog('/app/UserControls/RecordSelector.aspx?query=SELECT CustomerID, Name FROM Customers&", page.Attribute("uxDisabled_uxSelect", "onclick"))
+        Assert.EndsWith("/images/grid_select.gif", page.Attribute("uxDisabled_uxSelect", "src"))
+    End Sub
+
 End Class

@@ -77,4 +77,17 @@ Public Class SelectionWindowTests
         Assert.Contains("window.returnValue = [""Chiara Russo"", ""3""]; window.close();", window.Html)
     End Sub
 
+    <Fact>
+    Public Sub AnotherConnectionServesTheLookupAndTheWindow()
+        Dim page As New Browser
+        page.Open("/app/tests/Other.aspx")
+        Assert.Equal("Olga Other", page.Attribute("uxOther_uxValue", "value"))
+        Assert.Contains("&connectionString=Other'", page.Attribute("uxOther_uxSelect", "onclick"))
+        Dim window As Browser = OpenWindow(page, "uxOther")
+        Assert.Contains("<td>Olga Other</td>", window.Html)
+        Assert.DoesNotContain("Ada Brandt", window.Html)
+        page.Click("uxOther$uxClear")
+        Assert.Contains("&connectionString=Other'", page.Attribute("uxOther_uxSelect", "onclick"))
+    End Sub
+
 End Class

@@ -15,6 +15,18 @@
         pairs.Sort()
         uxLog.Text &= "ValuesReturned " & String.Join(";", CType(pairs.ToArray(GetType(String)), String())) & "."
     End Sub
+
+    Sub Customer_ValueCleared()
+        uxLog.Text &= "ValueCleared."
+    End Sub
+
+    Sub Customer_ActionClick()
+        uxLog.Text &= "ActionClick."
+    End Sub
+
+    Sub Check_Click(ByVal sender As Object, ByVal e As EventArgs)
+        uxLog.Text &= "Valid " & Page.IsValid & "."
+    End Sub
 </script>
 <html>
 <head runat="server"><title>Caller</title></head>
@@ -23,10 +35,13 @@
         <uc:RecordSelector ID="uxCustomer" runat="server" SelectQuery="SELECT CustomerID, Name, City FROM Customers"
             DataValueField="CustomerID" DataTextField="Name" VisibleColumns="Name,City" ShowNewButton="True" NewButtonUrl="tests/New.aspx"
             LinkToUrl="tests/Link.aspx" LinkCaption="Details" ShowActionButton="True" Tooltip="Pick a customer"
-            OnValuesReturned="Customer_ValuesReturned" />
+            RequiredField="True" ErrorMessage="A customer is required" ValidationGroup="customer"
+            OnValuesReturned="Customer_ValuesReturned" OnValueCleared="Customer_ValueCleared" OnActionClick="Customer_ActionClick" />
+        <asp:Button ID="uxCheck" runat="server" Text="Check" ValidationGroup="customer" OnClick="Check_Click" />
+        <asp:ValidationSummary ID="uxErrors" runat="server" ValidationGroup="customer" />
         <uc:RecordSelector ID="uxQuick" runat="server" SelectQuery="SELECT CustomerID, Name, City FROM Customers"
-            DataValueField="CustomerID" DataTextField="Name" AutoPostBack="False" />
-        <span id="log"><asp:Literal ID="uxLog" runat="server" /></span>
+            DataValueField="CustomerID" DataTextField="Name" AutoPostBack="False" AutoPostBackOnClear="False" />
+        <span id="log"><asp:Literal ID="uxLog" runat="server" EnableViewState="false" /></span>
         <span id="state"><%= uxCustomer.SelectedValue %>|<%= uxCustomer.SelectedItem %>|<%= uxCustomer.Text %>|<%= uxCustomer.HasValue %></span>
     </form>
 </body>
