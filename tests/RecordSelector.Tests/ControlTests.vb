@@ -25,11 +25,6 @@ Public Class ControlTests
         Assert.Equal("Chiara Russo", page.Attribute("uxCustomer_uxValue", "value"))
         Assert.Equal("ValuesReturned city=Milan;customerid=3;name=Chiara Russo.", page.Text("log"))
         Assert.Equal("3|Chiara Russo|Chiara Russo|True", page.Text("state"))
-    End Sub
-
-    <Fact>
-    Public Sub SelectedValueThatNoRowHoldsLeavesTheControlEmpty()
-        Dim page As New Browser
         page.Open("/app/tests/Caller.aspx?value=99")
         Assert.Equal("ValuesReturned .", page.Text("log"))
         Assert.Equal("|||False", page.Text("state"))
