@@ -53,7 +53,7 @@ Public Class Browser
         Return AttributeOf(element.Value, name)
     End Function
 
-    ''' <summary>The text of the element with the given id on the last page, tags left out</summary>
+    ''' <summary>The text of the span with the given id on the last page, tags left out</summary>
     Public Function Text(ByVal id As String) As String
         Dim element As Match = Regex.Match(Html, "id=""" & id & """[^>]*>(.*?)</span>", RegexOptions.Singleline)
         Return WebUtility.HtmlDecode(Regex.Replace(element.Groups(1).Value, "<[^>]*>", "")).Trim
