@@ -42,7 +42,7 @@ Partial Public Class UserControls_RecordSelector
         Dim db As New Database(connectionString)
         Dim filter As New List(Of String)
         If search <> "" Then
-            For Each column As DataColumn In db.ExecuteDataSet(CommandType.Text, _globalFunctions.CheckQuery(query, connectionString)).Tables(0).Columns
+            For Each column As DataColumn In db.ExecuteDataSet(CommandType.Text, _globalFunctions.ReturnValidQuery(query, "", "1 = 0", connectionString)).Tables(0).Columns
                 If column.DataType Is GetType(String) Then
                     filter.Add("a.[" & column.ColumnName & "] LIKE @p0")
                 End If
