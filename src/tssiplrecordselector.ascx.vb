@@ -986,17 +986,19 @@ Partial Class PELRAVIAControls_RecordSelector
                     If Me.DataValueField.Trim.ToLower = dc.ColumnName.ToLower Then
                         'Creating simple filter query based on the type of datadatavalue field
                         Select Case dc.DataType.Name.ToLower
-                            Case "decimal", "int32"
+                            Case "decimal", "int32", "int64", "int16", "byte"
                                 Dim numericValue As Decimal
                                 If Decimal.TryParse(_selectedValue, Globalization.NumberStyles.Number, Globalization.CultureInfo.InvariantCulture, numericValue) Then
                                     sb.Append("a.[" & dc.ColumnName & "] = " & numericValue.ToString(Globalization.CultureInfo.InvariantCulture))
                                 End If
-                            Case "string"
+                            Case "string", "guid"
                                 sb.Append("a.[" & dc.ColumnName & "] = '" & Replace(_selectedValue, "'", "''") & "'")
                         End Select
                         Exit For
                     End If
                 Next
+                'A value that builds no filter finds no row
+                If sb.Length = 0 Then sb.Append("1 = 0")
                 'Executing new query with the generated filter field to obtain the data textfield display value
                 ds = New DataSet
                 ds = db.ExecuteDataSet(CommandType.Text, _globalFunctions.ReturnValidQuery(_selectQuery, "", sb.ToString, _connectionString))

@@ -28,6 +28,10 @@ Public Class ControlTests
         page.Open("/app/tests/Caller.aspx?value=99")
         Assert.Equal("ValuesReturned .", page.Text("log"))
         Assert.Equal("|||False", page.Text("state"))
+        page.Open("/app/tests/Other.aspx?value=x")
+        Assert.Null(page.Attribute("uxOther_uxValue", "value"))
+        Assert.Equal("Savings", page.Attribute("uxAccount_uxValue", "value"))
+        Assert.Equal("Savings", page.Attribute("uxAccountKey_uxValue", "value"))
     End Sub
 
     <Fact>
