@@ -831,17 +831,17 @@ Partial Class PELRAVIAControls_RecordSelector
                 With strbuild
                     .Append(Request.ApplicationPath)
                     .Append("/UserControls/RecordSelector.aspx?")
-                    .AppendFormat("query={0}", modscript)
+                    .AppendFormat("query={0}", HttpUtility.UrlEncode(modscript))
                     ' the VisibleColumns parameter will have no value and hence will be null if user has set the ShowSearchFields property of the control to False
                     If Not _visibleColumns Is Nothing Then
-                        .AppendFormat("&VisibleColumns={0}", _visibleColumns)
+                        .AppendFormat("&VisibleColumns={0}", HttpUtility.UrlEncode(_visibleColumns))
                     Else
                         .AppendFormat("&VisibleColumns={0}", "N")
                     End If
                     'The Datafields holds both DataValueField and DataTextField values separated by a pipe.
-                    .AppendFormat("&Datafields={0}", _dataValueField)
+                    .AppendFormat("&Datafields={0}", HttpUtility.UrlEncode(_dataValueField))
                     .Append("|")
-                    .Append(_dataTextField)
+                    .Append(HttpUtility.UrlEncode(_dataTextField))
                     .AppendFormat("&RowReturned={0}", _rowReturned)
                     .AppendFormat("&SessionDatafields={0}", _dataFieldsReturned)
                     .AppendFormat("&MultiSelection={0}", _multiSelection)

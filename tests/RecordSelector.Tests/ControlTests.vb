@@ -7,8 +7,8 @@ Public Class ControlTests
     Public Sub SelectButtonOpensTheWindowWithTheUrlBuiltFromThePage()
         Dim page As New Browser
         page.Open("/app/tests/Caller.aspx")
-        Assert.Equal("javascript:OpenModalDialog('/app/UserControls/RecordSelector.aspx?query=SELECT CustomerID, Name, City FROM Customers" &
-                     "&VisibleColumns=Name,City&Datafields=CustomerID|Name&RowReturned=rowReturneduxCustomer&SessionDatafields=DataFieldsReturneduxCustomer" &
+        Assert.Equal("javascript:OpenModalDialog('/app/UserControls/RecordSelector.aspx?query=SELECT+CustomerID%2c+Name%2c+City+FROM+Customers" &
+                     "&VisibleColumns=Name%2cCity&Datafields=CustomerID|Name&RowReturned=rowReturneduxCustomer&SessionDatafields=DataFieldsReturneduxCustomer" &
                      "&MultiSelection=False&DialogHeight=470&DialogWidth=600&ShowSearchBox=True&HideColumnsGrid=N&fillRecordsInitially=True&autoPostBack=True'," &
                      "'uxSelect','470','600');", page.Attribute("uxCustomer_uxSelect", "onclick"))
         Assert.Equal("Pick a customer", page.Attribute("uxCustomer_uxSelect", "title"))
@@ -91,7 +91,7 @@ Public Class ControlTests
         Assert.EndsWith("/images/Grid_SelectDisabled.gif", page.Attribute("uxDisabled_uxSelect", "src"))
         Assert.EndsWith("/images/Grid_RefreshDisabled.gif", page.Attribute("uxDisabled_uxClear", "src"))
         page.Submit("uxEnable", "Enable")
-        Assert.StartsWith("javascript:OpenModalDialog('/app/UserControls/RecordSelector.aspx?query=SELECT CustomerID, Name FROM Customers&", page.Attribute("uxDisabled_uxSelect", "onclick"))
+        Assert.StartsWith("javascript:OpenModalDialog('/app/UserControls/RecordSelector.aspx?query=SELECT+CustomerID%2c+Name+FROM+Customers&", page.Attribute("uxDisabled_uxSelect", "onclick"))
         Assert.EndsWith("/images/grid_select.gif", page.Attribute("uxDisabled_uxSelect", "src"))
     End Sub
 

@@ -41,7 +41,7 @@ Public Class SelectionWindowTests
     Public Sub WindowHidesTheNumberedColumns()
         Dim page As New Browser
         page.Open("/app/tests/Caller.aspx")
-        Dim window As Browser = OpenWindow(page, "uxCustomer", "VisibleColumns=Name,City", "VisibleColumns=N", "HideColumnsGrid=N", "HideColumnsGrid=0,2")
+        Dim window As Browser = OpenWindow(page, "uxCustomer", "VisibleColumns=Name%2cCity", "VisibleColumns=N", "HideColumnsGrid=N", "HideColumnsGrid=0,2")
         Assert.Contains("<th scope=""col"">Name</th>" & vbLf & vbTab & vbTab & "</tr>", window.Html)
         Assert.Equal("Ada Brandt,Bruno Keller,Chiara Russo,Dmitri Orlov", ListedNames(window))
     End Sub
