@@ -216,9 +216,8 @@ Partial Class PELRAVIAControls_RecordSelector
                 uxClear.ImageUrl = String.Format("~/app_themes/{0}/images/grid_Refresh.gif", Page.Theme)
                 uxClick.ImageUrl = String.Format("~/app_themes/{0}/images/RecordSelector_Click.png", Page.Theme)
                 uxClick.Enabled = True
-                Dim args As New EventArgs
                 uxSelect.Attributes.Add("source", "")
-                Page_Load(Me, args)
+                Page_Load(Me, EventArgs.Empty)
                 uxSelect.Attributes.Remove("source")
             End If
         End Set
@@ -588,7 +587,6 @@ Partial Class PELRAVIAControls_RecordSelector
         End Get
         Set(ByVal value As Object)
             _dataSource = value
-            Dim args As New EventArgs
         End Set
     End Property
 
@@ -707,8 +705,7 @@ Partial Class PELRAVIAControls_RecordSelector
         'Provides Required Field Validation.
 
         If RequiredField Then
-            Dim cont As New Control
-            cont = Me.FindControl(Me.ID & "ReqExp")
+            Dim cont As Control = Me.FindControl(Me.ID & "ReqExp")
             If cont Is Nothing Then
                 Dim reqval As New RequiredFieldValidator
                 With reqval
@@ -977,7 +974,7 @@ Partial Class PELRAVIAControls_RecordSelector
         End If
         Dim sb As New StringBuilder
 
-        Dim ds As New DataSet
+        Dim ds As DataSet
         Try
             If Not Me.DataTextField.Trim = String.Empty And Not Me.DataValueField.Trim = String.Empty Then
                 'Reading the first record to obtain the data value type.
@@ -1000,7 +997,6 @@ Partial Class PELRAVIAControls_RecordSelector
                 'A value that builds no filter finds no row
                 If sb.Length = 0 Then sb.Append("1 = 0")
                 'Executing new query with the generated filter field to obtain the data textfield display value
-                ds = New DataSet
                 ds = db.ExecuteDataSet(CommandType.Text, _globalFunctions.ReturnValidQuery(_selectQuery, "", sb.ToString, _connectionString))
                 If ds.Tables(0).Rows.Count = 1 Then
                     For Each dc As DataColumn In ds.Tables(0).Columns
