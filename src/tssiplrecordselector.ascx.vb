@@ -866,7 +866,7 @@ Partial Class PELRAVIAControls_RecordSelector
                 End If
             ElseIf cancel Then
                 uxSelect.Attributes.Remove("onclick")
-                uxSelect.Attributes.Add("onclick", "javascript:showmessage('" & message & "');")
+                uxSelect.Attributes.Add("onclick", String.Format(_scriptAlert, message))
             End If
         ElseIf uxSelect.Attributes.Count > 0 Then
             uxSelect.Attributes.Remove("onclick")
